@@ -1,6 +1,6 @@
 Imports System.IO
 
-Module DBFunctionMailgaMailY
+Module DBFunctionMailgaMail
 
     Public cmd1 As OleDb.OleDbCommand
     Public dr1 As OleDb.OleDbDataReader
