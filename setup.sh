@@ -1,13 +1,13 @@
 #!/usr/bin/env bash
 # Sets up this machine for building, running and testing both programs (run as root):
-# Mono, Xvfb, SQLite, Japanese fonts, exim4 (SMTP) and dovecot (POP3) on localhost with three
+# Mono, Xvfb, SQLite, Japanese fonts, exim4 (SMTP) and dovecot (POP3) on localhost with four
 # test mailboxes, and CUPS with its PDF printer as the default printer.
 set -e
 export DEBIAN_FRONTEND=noninteractive
 apt-get update
 apt-get install -y mono-complete xvfb xauth sqlite3 fonts-ipafont-gothic exim4-daemon-light dovecot-pop3d \
   cups printer-driver-cups-pdf
-for user in mgwatch mgnotice mgother; do
+for user in mgwatch mgnotice mgnotice2 mgother; do
   id "$user" >/dev/null 2>&1 || useradd -m "$user"
   echo "$user:${user}pw" | chpasswd
   touch "/var/mail/$user"; chown "$user:mail" "/var/mail/$user"; chmod 660 "/var/mail/$user"

@@ -20,7 +20,7 @@ Public Class Basp21
             message.Subject = Subject
             Dim builder As New BodyBuilder With {.TextBody = Body}
             For Each attachment As String In Attachments.Split(ControlChars.Tab)
-                If attachment <> "" Then builder.Attachments.Add(attachment)
+                If attachment <> "" Then builder.Attachments.Add(attachment.Replace("\", "/"))
             Next
             message.Body = builder.ToMessageBody()
             message.WriteTo(Path.Combine(QueueFolder, Guid.NewGuid().ToString("N") & ".eml"))

@@ -252,7 +252,7 @@ Public Class frmMailgaMail
     ''' <summary>
     ''' Moves the shared ModeStatus flag through its cycle: 0 stopped, 1 start requested, 2
     ''' monitoring, 3 stop requested. Each branch writes the new value to the registry before
-    ''' calling ProcessFork, so the stored value is already the new one when MailgaMailX is invoked.
+    ''' calling ProcessFork, so the stored value is already the new one when the monitor MailgaMailY is started.
     ''' </summary>
     Private Sub ButtonStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click
         Dim i As Integer
@@ -291,7 +291,7 @@ Public Class frmMailgaMail
                 SetValue = DataArea.ModeStatus.ToString
                 Call RegAccess.SetReg(flStart, ValueName, SetValue)
                 '(Proc)
-                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailX", "MailgaMailX")
+                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailY.exe", "MailgaMailY.exe")
                 ButtonStart.Text = "停止"
                 EditMode(True)
             Case 1
@@ -304,7 +304,7 @@ Public Class frmMailgaMail
                 SetValue = DataArea.ModeStatus.ToString
                 Call RegAccess.SetReg(ValueName, flStart, SetValue)
                 '(Proc)
-                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailX", "MailgaMailX")
+                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailY.exe", "MailgaMailY.exe")
                 EditMode(True)
             Case 2
                 '監視中
@@ -315,7 +315,7 @@ Public Class frmMailgaMail
                 SetValue = DataArea.ModeStatus.ToString
                 Call RegAccess.SetReg(ValueName, flStart, SetValue)
                 '(Proc)
-                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailX", "MailgaMailX")
+                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailY.exe", "MailgaMailY.exe")
                 ButtonStart.Text = "開始"
                 EditMode(True)
             ' Pressing the button while a stop is pending requests a start again, without
@@ -329,7 +329,7 @@ Public Class frmMailgaMail
                 SetValue = DataArea.ModeStatus.ToString
                 Call RegAccess.SetReg(ValueName, flStart, SetValue)
                 '(Proc)
-                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailX", "MailgaMailX")
+                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailY.exe", "MailgaMailY.exe")
                 ButtonStart.Text = "停止"
                 EditMode(True)
         End Select
