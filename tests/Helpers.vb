@@ -229,7 +229,9 @@ Friend Class Dialogs
                 f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.Yes)
             ElseIf f.Modal AndAlso Actions.Count > 0 Then
                 Seen.Add(f)
-                Actions.Dequeue()(f)
+                Dim act As Action(Of Form) = Actions.Dequeue()
+                ' Run from the dialog's own loop, so that message boxes it raises are answered too.
+                f.BeginInvoke(Sub() act(f))
             End If
         Next
     End Sub
