@@ -190,14 +190,15 @@ End Module
 
 ''' <summary>
 ''' Answers the modal dialogs that appear while an action runs: each message box with the next
-''' answer given (Yes when none is left), keeping its text, and each of the program's own dialogs
-''' with the next action given.
+''' answer given (Yes when none is left), keeping its text, and each other dialog with the next
+''' action given (Mono's printing progress box is left alone).
 ''' </summary>
 Friend Class Dialogs
     Public ReadOnly Messages As New List(Of String)
     Private ReadOnly Answers As New Queue(Of DialogResult)
     Private ReadOnly Actions As New Queue(Of Action(Of Form))
     Private ReadOnly Seen As New HashSet(Of Form)
+    Private Pending As Form
 
     Public Function Answer(ByVal ParamArray Results As DialogResult()) As Dialogs
         For Each r As DialogResult In Results
@@ -221,17 +222,26 @@ Friend Class Dialogs
     End Sub
 
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
+        Seen.RemoveWhere(Function(f) Not f.Visible)
+        If Pending IsNot Nothing AndAlso Not Pending.Visible Then
+            Actions.Dequeue()
+            Pending = Nothing
+        End If
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If Not f.Visible OrElse Seen.Contains(f) Then Continue For
             If f.GetType().Name = "MessageBoxForm" Then
                 Seen.Add(f)
                 Messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
                 f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.Yes)
-            ElseIf f.Modal AndAlso Actions.Count > 0 Then
+            ElseIf f.GetType().Assembly Is GetType(frmMailgaMail).Assembly AndAlso f.Modal AndAlso Actions.Count > 0 Then
+                ' Run from the dialog's own loop, so that the message boxes it raises are answered too.
                 Seen.Add(f)
                 Dim act As Action(Of Form) = Actions.Dequeue()
-                ' Run from the dialog's own loop, so that message boxes it raises are answered too.
                 f.BeginInvoke(Sub() act(f))
+            ElseIf f.Modal AndAlso Actions.Count > 0 AndAlso f.GetType().Name <> "PrintingDialog" Then
+                ' A library's dialog may still be starting its loop: its action is repeated until it has gone.
+                Pending = f
+                Actions.Peek()(f)
             End If
         Next
     End Sub

@@ -183,4 +183,187 @@ Public Class WindowTests
         Assert.Equal(New Object() {1L}, Rows("SELECT ReceiveStatus FROM WatchTable").Single())
         Assert.Equal(New Object() {"mgnotice2@localhost"}, Rows("SELECT MAddr FROM NoticeTable WHERE SendStatus").Single())
     End Sub
+
+    <Fact>
+    Public Sub MonitoringAndSenderAreRequiredWhereTheCodeSaysSo()
+        Open({Watch("mgwatch")}, {})
+        Dim dialogs As New Dialogs()
+        dialogs.Run(Sub()
+                        Window.ButtonStart.PerformClick()
+                        Window.通知テストTToolStripMenuItem.PerformClick()
+                    End Sub)
+        Assert.Equal({Msg14, Msg14}, dialogs.Messages.ToArray())
+        Assert.Equal("0", RegAccess.GetReg("Software\MailgaMail", "ModeStatus"))
+        File.WriteAllText(Path.Combine(Dir, "MailgaMail.log"), "error")
+        RegAccess.SetReg("Software\MailgaMail", "ModeStatus", "2")
+        ModeStatus = 2
+        dialogs.Messages.Clear()
+        dialogs.Run(Sub()
+                        Window.初期化IToolStripMenuItem.PerformClick()
+                        Window.エラークリアLToolStripMenuItem.PerformClick()
+                        Window.通知テストTToolStripMenuItem.PerformClick()
+                    End Sub)
+        Assert.Equal({Msg15, Msg15, Msg15}, dialogs.Messages.ToArray())
+        Assert.True(File.Exists(Path.Combine(Dir, "MailgaMail.log")))
+        Assert.Single(Rows("SELECT * FROM WatchTable"))
+    End Sub
+
+    <Fact>
+    Public Sub StartAndStopMonitoringFromTheWindow()
+        Dim programDir As String = Global.MailgaMail.My.MyProject.Application.Info.DirectoryPath
+        For Each f As String In {"MailgaMailY.exe", "MailgaMailY.exe.config"}
+            File.Copy(Path.Combine(BinDir, f), Path.Combine(programDir, f), True)
+        Next
+        NewDatabase(Path.Combine(programDir, "MailgaMail.mgm"))
+        Store(Path.Combine(programDir, "MailgaMail.mgm"), {Watch("mgwatch", Sender:=True)}, {})
+        Open({Watch("mgwatch", Sender:=True)}, {})
+        Try
+            Window.ButtonStart.PerformClick()
+            Assert.Equal("停止", Window.ButtonStart.Text)
+            Assert.False(Window.ButtonRAdd.Enabled)
+            Assert.True(WaitUntil(Function() Window.lblStatus.Text = "監視状態：監視中", 40))
+            Assert.Equal("2", RegAccess.GetReg("Software\MailgaMail", "ModeStatus"))
+            Window.ButtonStart.PerformClick()
+            Assert.Equal("開始", Window.ButtonStart.Text)
+            Assert.True(WaitUntil(Function() Window.lblStatus.Text = "監視状態：停止中", 40))
+            Assert.True(Window.ButtonRAdd.Enabled)
+        Finally
+            For Each pid As String In Directory.GetDirectories("/proc").Select(Function(d) Path.GetFileName(d)).Where(Function(d) d.All(AddressOf Char.IsDigit))
+                Try
+                    If File.ReadAllText("/proc/" & pid & "/cmdline").Contains("MailgaMailY.exe") Then StopProcess(Process.GetProcessById(CInt(pid)))
+                Catch ex As Exception
+                End Try
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub InitializeEmptiesFoldersLogAndTablesAndCompacts()
+        Open({Watch("mgwatch")}, {Notice("mgnotice", 1)})
+        Query(Db, "INSERT INTO ReceiveTable (Contents, AttachCount, WatchTarget) VALUES (hex(randomblob(300000)), 1, 1)")
+        Query(Db, "INSERT INTO AttachFile VALUES (1, 'a.txt')")
+        Query(Db, "INSERT INTO SendTable VALUES ('x', 1)")
+        Directory.CreateDirectory(Path.Combine(Dir, "AttachFolder", "mail1"))
+        File.WriteAllText(Path.Combine(Dir, "AttachFolder", "mail1", "a.txt"), "a")
+        File.WriteAllText(Path.Combine(Dir, "MailQueue", "err", "e.eml"), "e")
+        File.WriteAllText(Path.Combine(Dir, "MailgaMail.log"), "error")
+        Dim sizeBefore As Long = New FileInfo(Db).Length
+        Dim dialogs As New Dialogs()
+        dialogs.Answer(DialogResult.Yes).Run(Sub() Window.初期化IToolStripMenuItem.PerformClick())
+        For Each table As String In {"WatchTable", "NoticeTable", "ReceiveTable", "AttachFile", "SendTable"}
+            Assert.Empty(Rows("SELECT * FROM " & table))
+        Next
+        Assert.True(New FileInfo(Db).Length < sizeBefore / 2)
+        Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(Dir, "AttachFolder")))
+        Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(Dir, "MailQueue", "err")))
+        Assert.False(File.Exists(Path.Combine(Dir, "MailgaMail.log")))
+        Assert.Empty(Window.CLBReceive.Items)
+        Assert.Empty(Window.CLBSend.Items)
+    End Sub
+
+    <Fact>
+    Public Sub ErrorClearEmptiesErrFolderAndDeletesLog()
+        Open({}, {})
+        Dim errDir As String = Path.Combine(Application.StartupPath, "MailQueue", "err")
+        Directory.CreateDirectory(errDir)
+        File.WriteAllText(Path.Combine(errDir, "e.eml"), "e")
+        File.WriteAllText(Path.Combine(Dir, "MailgaMail.log"), "error")
+        Window.エラークリアLToolStripMenuItem.PerformClick()
+        Assert.Empty(Directory.GetFileSystemEntries(errDir))
+        Assert.False(File.Exists(Path.Combine(Dir, "MailgaMail.log")))
+    End Sub
+
+    Private Function PrintableWindow() As Dialogs
+        Dim crypt As ReceiveAddr_STR = Watch("mgwatch", Sender:=True)
+        crypt.SendMethod = False
+        crypt.SendSentence = "open sesame"
+        Dim many As New List(Of ReceiveAddr_STR) From {crypt}
+        For i As Integer = 1 To 40
+            many.Add(Watch("user" & i.ToString()))
+        Next
+        Open(many.ToArray(), {Notice("mgnotice", 1), Notice("mgnotice2", 2), Notice("mgother", 3)})
+        Return New Dialogs()
+    End Function
+
+    <Fact>
+    Public Sub PreviewListsBothListsAndTheLogOnlyWhenThere()
+        Dim dialogs As Dialogs = PrintableWindow()
+        dialogs.Fill(Sub(f) f.DialogResult = DialogResult.Cancel).Run(Sub() Window.プレビューVToolStripMenuItem.PerformClick())
+        For Each text As String In {"監視元アドレス：mgwatch@localhost", "通知元に指定", "本文指定方法 = 暗号文", "暗号文：open sesame",
+                                    "監視元アドレス：user40@localhost", "通知内容:タイトルのみ", "通知内容:本文も送信", "通知内容:添付も送信"}
+            Assert.Contains(text, PrintData)
+        Next
+        Assert.DoesNotContain("--- エラーログ ---", PrintData)
+        File.WriteAllLines(Path.Combine(Dir, "MailgaMail.log"), {"first error", "second error"})
+        dialogs.Fill(Sub(f) f.DialogResult = DialogResult.Cancel).Run(Sub() Window.プレビューVToolStripMenuItem.PerformClick())
+        Assert.EndsWith("--- エラーログ ---" & vbNewLine & "first error" & vbNewLine & "second error" & vbNewLine, PrintData)
+        Assert.Empty(dialogs.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub PrintWritesEveryPageToThePdfPrinter()
+        Dim dialogs As Dialogs = PrintableWindow()
+        Dim pdfDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim started As Date = Now.AddSeconds(-1)
+        dialogs.Fill(Sub(f) f.DialogResult = DialogResult.OK).Run(Sub() Window.印刷PToolStripMenuItem.PerformClick())
+        Dim pdf As String = Nothing
+        Assert.True(WaitUntil(Function()
+                                  pdf = If(Directory.Exists(pdfDir), Directory.GetFiles(pdfDir, "*.pdf").FirstOrDefault(Function(p) File.GetLastWriteTime(p) > started), Nothing)
+                                  Return pdf IsNot Nothing
+                              End Function, 60))
+        Threading.Thread.Sleep(2000)
+        Dim pages As Integer = Text.RegularExpressions.Regex.Matches(File.ReadAllText(pdf, Text.Encoding.ASCII), "/Type\s*/Page[^s]").Count
+        Assert.True(pages >= 2, pages.ToString() & " pages")
+    End Sub
+
+    <Fact>
+    Public Sub PreviewThatCannotBeShownGivesM050()
+        ' Under Mono a missing printer is reported by the preview itself; a preview dialog that
+        ' can't be shown takes the program's own error path.
+        Dim dialogs As Dialogs = PrintableWindow()
+        Window.PrintPreviewDialog1.Dispose()
+        dialogs.Run(Sub() Window.プレビューVToolStripMenuItem.PerformClick())
+        Assert.StartsWith("(M050)", dialogs.Messages.Single())
+    End Sub
+
+    <Fact>
+    Public Sub NotificationTestMailReachesTheSender()
+        ClearAll()
+        Open({Watch("mgwatch", Sender:=True)}, {})
+        Dim dialogs As New Dialogs()
+        dialogs.Answer(DialogResult.Yes).Run(Sub() Window.通知テストTToolStripMenuItem.PerformClick())
+        Assert.Equal("テストは正常に行われました", dialogs.Messages.Last())
+        Dim mail As MimeKit.MimeMessage = WaitFor("mgwatch", "メール送信テスト(メールが参る！)", 30)
+        Assert.NotNull(mail)
+        Assert.Contains("メール送信テスト(メールが参る！)", mail.TextBody)
+        Assert.Equal("mgwatch@localhost", mail.From.Mailboxes.Single().Address)
+    End Sub
+
+    <Fact>
+    Public Sub VersionHelpAndExit()
+        Open({}, {})
+        Dim shown As Form = Nothing
+        Dim dialogs As New Dialogs()
+        dialogs.Fill(Sub(f)
+                         shown = f
+                         Assert.StartsWith(Title, DirectCast(f, frmAbout).lblAbout.Text)
+                         f.Close()
+                     End Sub).Run(Sub() Window.バージョン情報AToolStripMenuItem.PerformClick())
+        Assert.IsType(Of frmAbout)(shown)
+        Window.メールが参るのヘルプHToolStripMenuItem.PerformClick()
+        Window.終了XToolStripMenuItem.PerformClick()
+        Assert.True(Window.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub StoredSWidthThatFailsTheCheckIsDeleted()
+        RegAccess.SetReg("Software\MailgaMail", "SWidth", "0")
+        Dim dialogs As New Dialogs()
+        Dim regCheck As Reflection.MethodInfo = GetType(DataArea).Assembly.GetType("MailgaMail.MailgaMail").GetMethod("RegCheck", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        dialogs.Run(Sub() regCheck.Invoke(Nothing, Nothing))
+        Assert.Equal({Msg2}, dialogs.Messages.ToArray())
+        Assert.Equal("", RegAccess.GetReg("Software\MailgaMail", "SWidth"))
+        Assert.False(RegMode)
+        Assert.NotEqual("", RegAccess.GetReg("Software\MailgaMail", "XPOS"))
+    End Sub
 End Class

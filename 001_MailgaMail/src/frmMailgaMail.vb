@@ -291,7 +291,7 @@ Public Class frmMailgaMail
                 SetValue = DataArea.ModeStatus.ToString
                 Call RegAccess.SetReg(flStart, ValueName, SetValue)
                 '(Proc)
-                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailY.exe", "MailgaMailY.exe")
+                MailgaMail.ProcessFork(True, System.IO.Path.Combine(My.Application.Info.DirectoryPath, "MailgaMailY.exe"), "MailgaMailY.exe")
                 ButtonStart.Text = "停止"
                 EditMode(True)
             Case 1
@@ -304,7 +304,7 @@ Public Class frmMailgaMail
                 SetValue = DataArea.ModeStatus.ToString
                 Call RegAccess.SetReg(ValueName, flStart, SetValue)
                 '(Proc)
-                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailY.exe", "MailgaMailY.exe")
+                MailgaMail.ProcessFork(True, System.IO.Path.Combine(My.Application.Info.DirectoryPath, "MailgaMailY.exe"), "MailgaMailY.exe")
                 EditMode(True)
             Case 2
                 '監視中
@@ -315,7 +315,7 @@ Public Class frmMailgaMail
                 SetValue = DataArea.ModeStatus.ToString
                 Call RegAccess.SetReg(ValueName, flStart, SetValue)
                 '(Proc)
-                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailY.exe", "MailgaMailY.exe")
+                MailgaMail.ProcessFork(True, System.IO.Path.Combine(My.Application.Info.DirectoryPath, "MailgaMailY.exe"), "MailgaMailY.exe")
                 ButtonStart.Text = "開始"
                 EditMode(True)
             ' Pressing the button while a stop is pending requests a start again, without
@@ -329,7 +329,7 @@ Public Class frmMailgaMail
                 SetValue = DataArea.ModeStatus.ToString
                 Call RegAccess.SetReg(ValueName, flStart, SetValue)
                 '(Proc)
-                MailgaMail.ProcessFork(True, My.Application.Info.DirectoryPath & "\MailgaMailY.exe", "MailgaMailY.exe")
+                MailgaMail.ProcessFork(True, System.IO.Path.Combine(My.Application.Info.DirectoryPath, "MailgaMailY.exe"), "MailgaMailY.exe")
                 ButtonStart.Text = "停止"
                 EditMode(True)
         End Select
