@@ -449,7 +449,9 @@ Main:
 
                     If delRecord = True Then
                         'レコード更新
+                        If DBOpen(cn1, DBPath, "309") = False Then End
                         ReceiveTableRead()
+                        If DBClose(cn1, "310") = False Then End
 
                         'コンパクト
                         Try
