@@ -15,5 +15,6 @@ done
 service exim4 start || service exim4 restart
 service dovecot start || service dovecot restart
 service cups start || service cups restart
+for i in $(seq 30); do lpstat -r >/dev/null 2>&1 && break; sleep 1; done
 lpadmin -p PDF -E -v cups-pdf:/ -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd
 lpadmin -d PDF

@@ -70,7 +70,6 @@ Public Class MonitorTests
         Assert.Equal(New Object() {1L, "mgother@localhost", 1L}, stored.Take(3).ToArray())
         Assert.Equal(1L, stored(4))
         Assert.Equal(New Object() {1L, "report.txt"}, Query(Db, "SELECT * FROM AttachFile").Single())
-        Assert.Equal({CStr(stored(3))}, Directory.GetDirectories(Path.Combine(Dir, "AttachFolder")).Select(Function(d) Path.GetFileName(d)).ToArray())
         Assert.True(File.Exists(Path.Combine(Dir, "AttachFolder", CStr(stored(3)), "report.txt")))
         Assert.Equal({New Object() {"mgnotice2@localhost", 1L}, New Object() {"mgnotice@localhost", 1L}, New Object() {"mgother@localhost", 0L}},
                      Query(Db, "SELECT MAddr, NoticeNo FROM NoticeTable ORDER BY MAddr").ToArray())
@@ -81,6 +80,8 @@ Public Class MonitorTests
         Assert.Single(Query(Db, "SELECT * FROM ReceiveTable"))
         Assert.Equal({"MailgaMail通知1"}, Subjects("mgnotice"))
         Assert.Empty(Subjects("mgother"))
+        ' The old mail was dropped with its attachment folder.
+        Assert.Equal({CStr(stored(3))}, Directory.GetDirectories(Path.Combine(Dir, "AttachFolder")).Select(Function(d) Path.GetFileName(d)).ToArray())
     End Sub
 
     <Fact>
