@@ -88,6 +88,18 @@ Friend Module Programs
         P.WaitForExit()
     End Sub
 
+    ''' <summary>The running monitors, found by their command lines as Mono shows them.</summary>
+    Public Function Monitors() As List(Of Process)
+        Dim found As New List(Of Process)
+        For Each pid As String In Directory.GetDirectories("/proc").Select(Function(d) Path.GetFileName(d)).Where(Function(d) d.All(AddressOf Char.IsDigit))
+            Try
+                If File.ReadAllText("/proc/" & pid & "/cmdline").Contains("MailgaMailY.exe") Then found.Add(Process.GetProcessById(CInt(pid)))
+            Catch ex As Exception
+            End Try
+        Next
+        Return found
+    End Function
+
     ''' <summary>Runs a query on a database for checking what the programs stored.</summary>
     Public Function Query(ByVal DbFile As String, ByVal Sql As String) As List(Of Object())
         Dim rows As New List(Of Object())

@@ -34,6 +34,21 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub SecondMonitorEndsByItself()
+        Dim dir As String = NewProgramFolder()
+        SetModeStatus(dir, 0)
+        Dim first As Process = Start(dir, "MailgaMailY.exe")
+        Try
+            Threading.Thread.Sleep(5000)
+            Dim second As Process = Start(dir, "MailgaMailY.exe")
+            Assert.True(second.WaitForExit(30000))
+            Assert.False(first.HasExited)
+        Finally
+            StopProcess(first)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DatabaseStandInReadsBackAWatchTableRow()
         Dim dir As String = NewProgramFolder()
         DataArea.DBPath = Path.Combine(dir, "MailgaMail.mgm")

@@ -227,13 +227,11 @@ Public Class WindowTests
             Assert.Equal("開始", Window.ButtonStart.Text)
             Assert.True(WaitUntil(Function() Window.lblStatus.Text = "監視状態：停止中", 40))
             Assert.True(Window.ButtonRAdd.Enabled)
+            Window.ButtonStart.PerformClick()
+            Assert.True(WaitUntil(Function() Window.lblStatus.Text = "監視状態：監視中", 40))
+            Assert.Single(Monitors())
         Finally
-            For Each pid As String In Directory.GetDirectories("/proc").Select(Function(d) Path.GetFileName(d)).Where(Function(d) d.All(AddressOf Char.IsDigit))
-                Try
-                    If File.ReadAllText("/proc/" & pid & "/cmdline").Contains("MailgaMailY.exe") Then StopProcess(Process.GetProcessById(CInt(pid)))
-                Catch ex As Exception
-                End Try
-            Next
+            Monitors().ForEach(AddressOf StopProcess)
         End Try
     End Sub
 

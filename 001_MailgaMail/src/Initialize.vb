@@ -5,7 +5,8 @@ Module MailgaMail
     <STAThread()> _
     Sub main()
         '多重起動チェック
-        If UBound(System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)) Then
+        ' Under Mono the other copy is found by its command line (CmdLineAliveCheck).
+        If UBound(System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)) OrElse CmdLineAliveCheck("MailgaMail.exe") Then
             MsgBox("「メールが参る！」は既に起動されています。(M001)", MsgBoxStyle.OkOnly, "メールが参る！")
             End
         End If
@@ -316,6 +317,8 @@ End Sub
                 ProcessAliveCheck = True : Exit For
             End If
         Next myProcess
+        ' Under Mono the process is found by its command line instead (CmdLineAliveCheck).
+        If Not ProcessAliveCheck Then ProcessAliveCheck = CmdLineAliveCheck(myName, ProcessID)
 
     End Function
     Public Sub ProcessFork(ByVal Fork As Boolean, ByVal Dvn As String, ByVal ExeName As String)

@@ -504,6 +504,24 @@ Module DBFunctionMailgaMail
 
         Return newStr
     End Function
+    '********************************************************************
+    '　機能：ExeNameを実行中の他のプロセスの有無（自身は数えない）
+    '　戻値：True=実行中, ProcessID=見つかったプロセスのID
+    'Under Mono every other managed process is named "mono-sgen", not after its assembly as under
+    'Windows, so a running copy is found by its command line, which names its .exe. Windows has no
+    '/proc, so nothing is found there and the ProcessName checks stay as they are.
+    Function CmdLineAliveCheck(ByVal ExeName As String, Optional ByRef ProcessID As Integer = 0) As Boolean
+        For Each myProcess As Process In Process.GetProcesses()
+            Try
+                If myProcess.Id <> Process.GetCurrentProcess.Id AndAlso ("/" & File.ReadAllText("/proc/" & myProcess.Id & "/cmdline").Replace(Chr(0), "/")).Contains("/" & ExeName & "/") Then
+                    ProcessID = myProcess.Id
+                    Return True
+                End If
+            Catch
+            End Try
+        Next
+        Return False
+    End Function
 
 
 End Module

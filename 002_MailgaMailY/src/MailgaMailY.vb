@@ -38,7 +38,7 @@ Module MailgaMailY
         '自身の二重起動をチェック
         If UBound(System.Diagnostics.Process.GetProcessesByName( _
         System.Diagnostics.Process.GetCurrentProcess.ProcessName)) _
-        <> 0 Then
+        <> 0 OrElse CmdLineAliveCheck("MailgaMailY.exe") Then
             'すでに起動していると判断する
             End
         End If
