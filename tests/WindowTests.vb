@@ -303,6 +303,7 @@ Public Class WindowTests
         Dim dialogs As Dialogs = PrintableWindow()
         Dim pdfDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Dim started As Date = Now.AddSeconds(-1)
+        dialogs.Fill(Sub(f) f.DialogResult = DialogResult.Cancel).Run(Sub() Window.プレビューVToolStripMenuItem.PerformClick())
         dialogs.Fill(Sub(f) f.DialogResult = DialogResult.OK).Run(Sub() Window.印刷PToolStripMenuItem.PerformClick())
         Dim pdf As String = Nothing
         Assert.True(WaitUntil(Function()

@@ -505,8 +505,12 @@ Public Class frmMailgaMail
         ' Errors while showing the preview, for example with no printer, show message M050 instead
         ' of raising an exception.
         Try
+            ' Mono's preview leaves its own controller on the document, so a later 印刷 would draw
+            ' into a preview again; the document's controller is put back after it, as Windows does.
+            Dim Controller As Printing.PrintController = PrintDocument1.PrintController
             PrintPreviewDialog1.Document = PrintDocument1
             PrintPreviewDialog1.ShowDialog()
+            PrintDocument1.PrintController = Controller
         Catch ex As Exception
             MsgBox("(M050) プレビュー画面を表示しようとしたときにエラーが発生しました。 " & vbNewLine & "プリンタが接続されているか確認してください。", MsgBoxStyle.OkOnly, "メールが参る！")
         End Try
