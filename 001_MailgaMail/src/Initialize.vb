@@ -21,6 +21,9 @@ Module MailgaMail
         RegCheck()
 
         Splash.Show()
+        ' Under Mono a form is painted only once its window's events are handled, which Refresh
+        ' does not do, and main has no message loop yet.
+        System.Windows.Forms.Application.DoEvents()
         Splash.Refresh()
 
         ' データベースを開く
