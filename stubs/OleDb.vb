@@ -1,5 +1,6 @@
 ' Stand-in for Jet's OLE DB provider, which does not run under Mono: the called members of
-' OleDbConnection, OleDbCommand and OleDbDataReader, handing on to SQLite (Microsoft.Data.Sqlite).
+' OleDbConnection, OleDbTransaction, OleDbCommand and OleDbDataReader, handing on to SQLite
+' (Microsoft.Data.Sqlite).
 Imports Microsoft.Data.Sqlite
 
 Namespace Global.OleDb
@@ -17,6 +18,10 @@ Namespace Global.OleDb
             If Connection IsNot Nothing Then Connection.Close()
         End Sub
 
+        Public Function BeginTransaction() As OleDbTransaction
+            Return New OleDbTransaction(Connection.BeginTransaction())
+        End Function
+
         ' Keeps the Data Source of a Jet connection string, as a Unix path; the password is not used.
         ' A missing file fails to open, as with Jet.
         Friend Shared Function SqliteConnectionString(ByVal JetString As String) As String
@@ -32,11 +37,31 @@ Namespace Global.OleDb
         End Function
     End Class
 
+    Public Class OleDbTransaction
+        Friend ReadOnly Transaction As SqliteTransaction
+
+        Friend Sub New(ByVal Transaction As SqliteTransaction)
+            Me.Transaction = Transaction
+        End Sub
+
+        Public Sub Commit()
+            Transaction.Commit()
+        End Sub
+
+        Public Sub Rollback()
+            Transaction.Rollback()
+        End Sub
+    End Class
+
     Public Class OleDbCommand
         Private ReadOnly Command As SqliteCommand
 
         Public Sub New(ByVal Sql As String, ByVal Connection As OleDbConnection)
             Command = New SqliteCommand(Sql, Connection.Connection)
+        End Sub
+
+        Public Sub New(ByVal Sql As String, ByVal Connection As OleDbConnection, ByVal Transaction As OleDbTransaction)
+            Command = New SqliteCommand(Sql, Connection.Connection, Transaction.Transaction)
         End Sub
 
         Public Function ExecuteScalar() As Object

@@ -152,7 +152,7 @@ Module DBFunctionMailgaMail
             File.Delete(TempDBPath)
 
         Catch
-
+            CompactDB = False
         End Try
 
     End Function
@@ -242,13 +242,17 @@ Module DBFunctionMailgaMail
                           ByVal Where As String, ByVal SetValues As String,
                           ByVal Values As String,
                           ByVal Sno As String) As Boolean
+        Dim tran As OleDb.OleDbTransaction = Nothing
         Try
             If Where = "" Then
-                cmd = New OleDb.OleDbCommand("DELETE FROM " & TableName, cn)
+                '削除と追加は一つのトランザクションで行い、追加に失敗すれば元のレコードを残す
+                tran = cn.BeginTransaction()
+                cmd = New OleDb.OleDbCommand("DELETE FROM " & TableName, cn, tran)
                 cmd.ExecuteNonQuery()
                 cmd = New OleDb.OleDbCommand(
-                        "INSERT INTO " & TableName & " values(" & Values & ")", cn)
+                        "INSERT INTO " & TableName & " values(" & Values & ")", cn, tran)
                 cmd.ExecuteNonQuery()
+                tran.Commit()
             Else
                 cmd = New OleDb.OleDbCommand(
                         "UPDATE " & TableName & " SET " & SetValues & " WHERE " & Where, cn)
@@ -256,6 +260,7 @@ Module DBFunctionMailgaMail
             End If
             RecordUpdate = True
         Catch
+            If tran IsNot Nothing Then tran.Rollback()
             Cursor.Current = Cursors.Default
             Application.DoEvents()
             RecordUpdate = False
@@ -361,11 +366,11 @@ Module DBFunctionMailgaMail
             Dim SqlStr As String
 
             SqlStr = "SELECT COUNT(" & Fld & ") FROM (SELECT DISTINCT "
-            SqlStr = SqlStr & Fld & " FROM " & TableName & ")"
+            SqlStr = SqlStr & Fld & " FROM " & TableName
             If Where <> "" Then
                 SqlStr = SqlStr & " WHERE " & Where
             End If
-            cmd = New OleDb.OleDbCommand(SqlStr, cn)
+            cmd = New OleDb.OleDbCommand(SqlStr & ")", cn)
             RecordCount = CInt(cmd.ExecuteScalar())
             RecordDistinctCountGet = True
         Catch
@@ -399,12 +404,12 @@ Module DBFunctionMailgaMail
             If RecCnt = 0 Then
                 Dim SqlStr As String
                 SqlStr = "SELECT " & Fld & " FROM (SELECT DISTINCT "
-                SqlStr = SqlStr & Fld & " FROM " & TableName & ")"
+                SqlStr = SqlStr & Fld & " FROM " & TableName
                 If Where = "" Then
-                    cmd = New OleDb.OleDbCommand(SqlStr, cn)
+                    cmd = New OleDb.OleDbCommand(SqlStr & ")", cn)
                 Else
                     cmd = New OleDb.OleDbCommand(SqlStr &
-                         " WHERE " & Where, cn)
+                         " WHERE " & Where & ")", cn)
                 End If
 
                 dr = cmd.ExecuteReader()
@@ -495,7 +500,7 @@ Module DBFunctionMailgaMail
             newStr = .GetString(b2)
         End With
 
-        newByteLen = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(newStr) - Start + 1
+        newByteLen = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(newStr)
         If Asc(Right(newStr, 1)) = 0 Then
             Return newStr.Substring(0, newStr.Length - 1)
         ElseIf Length = newByteLen - 1 Then

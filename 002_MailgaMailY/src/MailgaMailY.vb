@@ -316,6 +316,7 @@ Main:
                                                 Try
                                                     queueRtn = bobj.FlushMail(strMailSend, MailQueue)
                                                 Catch ex As Exception
+                                                    queueRtn = 0
                                                 End Try
                                                 If queueRtn <= 0 Then
                                                     DDate = Now()
@@ -639,37 +640,43 @@ Main:
             If IsArray(cbrtn) = True Then
                 Counter = 0
                 For Each msgfile In cbrtn
-                    Mcnt = Mcnt + 1
-                    If Mcnt = 1 Then
-                        ReDim TempRMail(1)
-                    Else
-                        ReDim Preserve TempRMail(Mcnt)
-                    End If
+                    Try
+                        Mcnt = Mcnt + 1
+                        If Mcnt = 1 Then
+                            ReDim TempRMail(1)
+                        Else
+                            ReDim Preserve TempRMail(Mcnt)
+                        End If
 
-                    s1 = Now()
-                    WkAttachDir = s1.Year.ToString & Format(s1.Month, "00") & Format(s1.Day, "00") & Format(s1.Hour, "00") & Format(s1.Minute, "00") & Format(s1.Second, "00") & Format(s1.Millisecond, "000") & Counter.ToString & "_" & ReceiveAddr(ReceiveAddrIndex).MAddr
-                    NewAttachDir = AttachFolder & "\" & WkAttachDir
+                        s1 = Now()
+                        WkAttachDir = s1.Year.ToString & Format(s1.Month, "00") & Format(s1.Day, "00") & Format(s1.Hour, "00") & Format(s1.Minute, "00") & Format(s1.Second, "00") & Format(s1.Millisecond, "000") & Counter.ToString & "_" & ReceiveAddr(ReceiveAddrIndex).MAddr
+                        NewAttachDir = AttachFolder & "\" & WkAttachDir
 
-                    Directory.CreateDirectory(NewAttachDir)
+                        Directory.CreateDirectory(NewAttachDir)
 
-                    cbrtn = bobj.ReadMail(msgfile, "subject:from:date:", NewAttachDir)
+                        cbrtn = bobj.ReadMail(msgfile, "subject:from:date:", NewAttachDir)
 
-                    TempRMail(Mcnt).MAddr = ReceiveAddr(ReceiveAddrIndex).MAddr
+                        TempRMail(Mcnt).MAddr = ReceiveAddr(ReceiveAddrIndex).MAddr
 
-                    TempRMail(Mcnt).Sender = Mid(cbrtn(1), 7)
-                    TempRMail(Mcnt).SendDate = DateTime.Parse(Mid(cbrtn(2), 7))
-                    TempRMail(Mcnt).ReceiveDate = s1
-                    TempRMail(Mcnt).Subject = Mid(cbrtn(0), 10)
-                    TempRMail(Mcnt).Contents = Mid(cbrtn(3), 7)
-                    TempRMail(Mcnt).AttachFolderName = WkAttachDir
-                    TempRMail(Mcnt).AttachCount = Directory.GetFiles(NewAttachDir).Length
-                    '添付ファイルが無い場合にディレクトリもなし
-                    If TempRMail(Mcnt).AttachCount <= 0 Then
+                        TempRMail(Mcnt).Sender = Mid(cbrtn(1), 7)
+                        TempRMail(Mcnt).SendDate = DateTime.Parse(Mid(cbrtn(2), 7))
+                        TempRMail(Mcnt).ReceiveDate = s1
+                        TempRMail(Mcnt).Subject = Mid(cbrtn(0), 10)
+                        TempRMail(Mcnt).Contents = Mid(cbrtn(3), 7)
+                        TempRMail(Mcnt).AttachFolderName = WkAttachDir
+                        TempRMail(Mcnt).AttachCount = Directory.GetFiles(NewAttachDir).Length
+                        '添付ファイルが無い場合にディレクトリもなし
+                        If TempRMail(Mcnt).AttachCount <= 0 Then
+                            Call DeleteDirectory(NewAttachDir)
+                        End If
+                        TempRMail(Mcnt).WatchTarget = ReceiveAddr(ReceiveAddrIndex).ReceiveStatus
+
+                        Counter = Counter + 1
+                    Catch ex As Exception
+                        '読めないメールは数えず、その添付ファイルフォルダを削除して次のメールへ
+                        Mcnt = Mcnt - 1
                         Call DeleteDirectory(NewAttachDir)
-                    End If
-                    TempRMail(Mcnt).WatchTarget = ReceiveAddr(ReceiveAddrIndex).ReceiveStatus
-
-                    Counter = Counter + 1
+                    End Try
 
                 Next
             End If
@@ -975,7 +982,7 @@ Main:
     Private Sub SendTableRead()
         Dim s1 As Integer
 
-        If RecordCountGet(cn1, cmd1, dr1, DBPath, "SendTable", "", RMailCnt, "321") = False Then
+        If RecordCountGet(cn1, cmd1, dr1, DBPath, "SendTable", "", SMailCnt, "321") = False Then
             End
         End If
 
