@@ -1,7 +1,7 @@
 Imports System.IO
 Imports MailgaMail
 
-''' <summary>The shared module's database functions, called as the programs call them.</summary>
+''' <summary>The shared module's database functions and the registry access, called as the programs call them.</summary>
 Public Class ModuleTests
 
     Private ReadOnly Db As String = Path.Combine(NewProgramFolder(), "MailgaMail.mgm")
@@ -29,5 +29,10 @@ Public Class ModuleTests
         Assert.False(RecordUpdate(cn1, cmd1, dr1, Db, "WatchTable", "", "", "'one value'", "t"))
         DBClose(cn1, "t")
         Assert.Equal(2, Query(Db, "SELECT MAddr FROM WatchTable").Count)
+    End Sub
+
+    <Fact>
+    Public Sub DeletingFromAMissingRegistryKeyDoesNothing()
+        Assert.True(DeleteReg("Software\MailgaMail\Missing", "SWidth"))
     End Sub
 End Class

@@ -44,6 +44,8 @@ Module RegAccess
         Dim reg As RegistryKey
         'キーを指定して開く
         reg = Registry.LocalMachine.OpenSubKey(key, True)
+        ' A missing key leaves nothing to delete.
+        If reg Is Nothing Then Return True
         ' Neither call raises an error when the value or the subkey of that name is missing.
         reg.DeleteValue(nm, False)
         reg.DeleteSubKey(nm, False)

@@ -669,6 +669,8 @@ Public Class frmMailgaMail
             e.HasMorePages = False
             PrintInd = 0
         End If
+        fnt.Dispose()
+        sf.Dispose()
     End Sub
 
     Private Sub 印刷PToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 印刷PToolStripMenuItem.Click
