@@ -27,7 +27,7 @@ Friend Module Programs
         If File.Exists(DbFile) Then File.Delete(DbFile)
         Using cn As New SqliteConnection("Data Source=" & DbFile)
             cn.Open()
-            Using cmd As New SqliteCommand(File.ReadAllText(Path.Combine(Root, "002_MailgaMailY", "src", "MailgaMail.sql")), cn)
+            Using cmd As New SqliteCommand(File.ReadAllText(Path.Combine(Root, "MailgaMailY", "src", "MailgaMail.sql")), cn)
                 cmd.ExecuteNonQuery()
             End Using
         End Using
