@@ -2,7 +2,7 @@
 ''' With no access modifier this module is Friend, so each member is a single shared copy that every
 ''' form in the assembly sees and can use without qualifying it.
 ''' </summary>
-Module DataArea
+Partial Module DataArea
 
     ''' <summary>
     ''' This is a value type, so reading an element of ReceiveAddr gives a copy, and a change only

@@ -1,8 +1,8 @@
 ''' <summary>
-''' This module is also Friend by default, so the mail tables and work areas below are one copy for
-''' the whole program.
+''' The mail tables and work areas of the module, one copy for the whole program as the rest of it
+''' is.
 ''' </summary>
-Module DataArea2
+Partial Module DataArea
 
     Public Structure RMail_STR
         Public ReceiveNo As Integer    '受信項目番号
