@@ -7,11 +7,11 @@ Module MailgaMail
         '多重起動チェック
         ' Under Mono the other copy is found by its command line (CmdLineAliveCheck).
         If UBound(System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)) OrElse CmdLineAliveCheck("MailgaMail.exe") Then
-            MsgBox("「メールが参る！」は既に起動されています。(M001)", MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox(DataArea.Msg1, MsgBoxStyle.OkOnly, DataArea.Title)
             End
         End If
 
-        DataArea.Title1 = "メールが参る！"
+        DataArea.Title1 = DataArea.Title
         DataArea.APPath = System.Windows.Forms.Application.StartupPath
         ' The database file is always looked for in the program's own folder, not the working
         ' directory.

@@ -152,7 +152,7 @@ Public Class frmMailgaMail
             Exit Sub
         End If
 
-        If MsgBox("指定されたアドレスを削除しますか？", MsgBoxStyle.YesNo, "メールが参る！") = MsgBoxResult.Yes Then
+        If MsgBox(DataArea.Msg12, MsgBoxStyle.YesNo, DataArea.Title) = MsgBoxResult.Yes Then
 
             ' Compacts the array in place, with j counting kept entries. List item k belongs to
             ' array entry k + 1. Example: three entries with item 1 selected; entries 1 and 3 move
@@ -217,7 +217,7 @@ Public Class frmMailgaMail
             Exit Sub
         End If
 
-        If MsgBox("指定されたアドレスを削除しますか？", MsgBoxStyle.YesNo, "メールが参る！") = MsgBoxResult.Yes Then
+        If MsgBox(DataArea.Msg12, MsgBoxStyle.YesNo, DataArea.Title) = MsgBoxResult.Yes Then
             j = 0
             ' Same compaction as ButtonRDel, applied to SendAddr and NoticeTable.
             For i = 1 To DataArea.SendCnt
@@ -257,9 +257,6 @@ Public Class frmMailgaMail
     Private Sub ButtonStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click
         Dim i As Integer
         Dim rtn As Boolean
-        Dim flStart As String
-        Dim ValueName As String
-        Dim SetValue As String
 
         ' Checkbox states are saved to the database before the mode changes, because every branch
         ' below locks the lists with EditMode(True).
@@ -280,16 +277,13 @@ Public Class frmMailgaMail
                     Next
                 End If
                 If Not rtn Then
-                    MsgBox("通知元アドレスが指定されていません。", MsgBoxStyle.OkOnly, "メールが参る！")
+                    MsgBox(DataArea.Msg14, MsgBoxStyle.OkOnly, DataArea.Title)
                     Exit Sub
                 End If
 
                 DataArea.ModeStatus = 1
                 '(Reg)
-                flStart = "Software\MailgaMail"
-                ValueName = "ModeStatus"
-                SetValue = DataArea.ModeStatus.ToString
-                Call RegAccess.SetReg(flStart, ValueName, SetValue)
+                Call RegAccess.SetReg(DataArea.RegKey, "ModeStatus", DataArea.ModeStatus.ToString)
                 '(Proc)
                 MailgaMail.ProcessFork(True, System.IO.Path.Combine(My.Application.Info.DirectoryPath, "MailgaMailY.exe"), "MailgaMailY.exe")
                 ButtonStart.Text = "停止"
@@ -299,10 +293,7 @@ Public Class frmMailgaMail
                 ButtonStart.Text = "開始"
                 DataArea.ModeStatus = 3 '監視停止要求中
                 '(Reg)
-                ValueName = "Software\MailgaMail"
-                flStart = "ModeStatus"
-                SetValue = DataArea.ModeStatus.ToString
-                Call RegAccess.SetReg(ValueName, flStart, SetValue)
+                Call RegAccess.SetReg(DataArea.RegKey, "ModeStatus", DataArea.ModeStatus.ToString)
                 '(Proc)
                 MailgaMail.ProcessFork(True, System.IO.Path.Combine(My.Application.Info.DirectoryPath, "MailgaMailY.exe"), "MailgaMailY.exe")
                 EditMode(True)
@@ -310,10 +301,7 @@ Public Class frmMailgaMail
                 '監視中
                 DataArea.ModeStatus = 3 '監視停止要求中
                 '(Reg)
-                ValueName = "Software\MailgaMail"
-                flStart = "ModeStatus"
-                SetValue = DataArea.ModeStatus.ToString
-                Call RegAccess.SetReg(ValueName, flStart, SetValue)
+                Call RegAccess.SetReg(DataArea.RegKey, "ModeStatus", DataArea.ModeStatus.ToString)
                 '(Proc)
                 MailgaMail.ProcessFork(True, System.IO.Path.Combine(My.Application.Info.DirectoryPath, "MailgaMailY.exe"), "MailgaMailY.exe")
                 ButtonStart.Text = "開始"
@@ -324,10 +312,7 @@ Public Class frmMailgaMail
                 '監視停止要求中
                 DataArea.ModeStatus = 1
                 '(Reg)
-                ValueName = "Software\MailgaMail"
-                flStart = "ModeStatus"
-                SetValue = DataArea.ModeStatus.ToString
-                Call RegAccess.SetReg(ValueName, flStart, SetValue)
+                Call RegAccess.SetReg(DataArea.RegKey, "ModeStatus", DataArea.ModeStatus.ToString)
                 '(Proc)
                 MailgaMail.ProcessFork(True, System.IO.Path.Combine(My.Application.Info.DirectoryPath, "MailgaMailY.exe"), "MailgaMailY.exe")
                 ButtonStart.Text = "停止"
@@ -360,24 +345,16 @@ Public Class frmMailgaMail
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
         Dim str As String
-        Dim flStart As String
-        Dim ValueName As String
-        Dim SetValue As String
 
         ' Reset first so that a missing or empty registry value counts as stopped, and that 0 is
         ' written back to create the value.
         DataArea.ModeStatus = 0
         '(Reg)
-        ValueName = "Software\MailgaMail"
-        flStart = "ModeStatus"
-        str = RegAccess.GetReg(ValueName, flStart)
+        str = RegAccess.GetReg(DataArea.RegKey, "ModeStatus")
         If str <> "" Then
             DataArea.ModeStatus = Integer.Parse(str)
         Else
-            flStart = "Software\MailgaMail"
-            ValueName = "ModeStatus"
-            SetValue = DataArea.ModeStatus.ToString
-            Call RegAccess.SetReg(flStart, ValueName, SetValue)
+            Call RegAccess.SetReg(DataArea.RegKey, "ModeStatus", DataArea.ModeStatus.ToString)
         End If
 
         '状態
@@ -512,7 +489,7 @@ Public Class frmMailgaMail
             PrintPreviewDialog1.ShowDialog()
             PrintDocument1.PrintController = Controller
         Catch ex As Exception
-            MsgBox("(M050) プレビュー画面を表示しようとしたときにエラーが発生しました。 " & vbNewLine & "プリンタが接続されているか確認してください。", MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox("(M050) プレビュー画面を表示しようとしたときにエラーが発生しました。 " & vbNewLine & "プリンタが接続されているか確認してください。", MsgBoxStyle.OkOnly, DataArea.Title)
         End Try
 
     End Sub
@@ -709,7 +686,7 @@ Public Class frmMailgaMail
         ' Allowed only while stopped. The test uses the first watched address marked as sender as
         ' both sender and recipient, with that entry's SMTP server.
         If DataArea.ModeStatus <> 0 Then
-            MsgBox("本機能はオフラインの場合のみ使用できます。", MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox(DataArea.Msg15, MsgBoxStyle.OkOnly, DataArea.Title)
             Exit Sub
         End If
         If DataArea.ReceiveCnt <= 0 Then Exit Sub
@@ -723,17 +700,17 @@ Public Class frmMailgaMail
             End If
         Next
         If Not rtn Then
-            MsgBox("通知元アドレスが指定されていません。", MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox(DataArea.Msg14, MsgBoxStyle.OkOnly, DataArea.Title)
             Exit Sub
         End If
 
         If MsgBox("通知元設定テストを行います。" & vbNewLine & "テスト時に通知元を監視対象にしているとテストメッセージの受信を通知先へ送信する場合もあります。" & vbNewLine & "よろしいですか？", _
-                  MsgBoxStyle.YesNo, "メールが参る！") = MsgBoxResult.Yes Then
+                  MsgBoxStyle.YesNo, DataArea.Title) = MsgBoxResult.Yes Then
             With DataArea.ReceiveAddr(addrInd)
                 Call MailSendingTest(.MAddr, .SMTP, .MAddr, rtn2)
             End With
             If rtn2 Then
-                MsgBox("テストは正常に行われました", MsgBoxStyle.OkOnly, "メールが参る！")
+                MsgBox("テストは正常に行われました", MsgBoxStyle.OkOnly, DataArea.Title)
             End If
         End If
     End Sub
@@ -749,7 +726,7 @@ Public Class frmMailgaMail
         Dim ex As Exception
 
         If SAddr = "" Or SMTP = "" Or RAddr = "" Then
-            MsgBox("送信元メールアドレス、通知先メールアドレス、又はSMTPサーバがセットされていません。", MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox("送信元メールアドレス、通知先メールアドレス、又はSMTPサーバがセットされていません。", MsgBoxStyle.OkOnly, DataArea.Title)
             rtn = False
             Exit Sub
         End If
@@ -782,7 +759,7 @@ Public Class frmMailgaMail
             Me.Cursor = System.Windows.Forms.Cursors.Default 'カーソルを元に戻す
         Catch ex
             Me.Cursor = System.Windows.Forms.Cursors.Default
-            MsgBox("メール送信テストエラーです。", MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox("メール送信テストエラーです。", MsgBoxStyle.OkOnly, DataArea.Title)
             rtn = False
         End Try
 
@@ -795,7 +772,7 @@ Public Class frmMailgaMail
     Private Sub エラークリアLToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
     Handles エラークリアLToolStripMenuItem.Click
         If DataArea.ModeStatus <> 0 Then
-            MsgBox("本機能はオフラインの場合のみ使用できます。", MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox(DataArea.Msg15, MsgBoxStyle.OkOnly, DataArea.Title)
             Exit Sub
         End If
 
@@ -883,12 +860,12 @@ Public Class frmMailgaMail
     ''' </summary>
     Private Sub 初期化IToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 初期化IToolStripMenuItem.Click
         If DataArea.ModeStatus <> 0 Then
-            MsgBox("本機能はオフラインの場合のみ使用できます。", MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox(DataArea.Msg15, MsgBoxStyle.OkOnly, DataArea.Title)
             Exit Sub
         End If
 
         If MsgBox("MailgaMailに設定、或いは蓄えられた情報は完全に初期化されます。よろしいですか？", _
-               MsgBoxStyle.YesNo, "メールが参る！") = MsgBoxResult.Yes Then
+               MsgBoxStyle.YesNo, DataArea.Title) = MsgBoxResult.Yes Then
             'フォルダ削除(AttachFolder)
             If System.IO.Directory.Exists(DataArea.APPath & "\AttachFolder") Then
                 DeleteDirectory(DataArea.APPath & "\AttachFolder")

@@ -25,35 +25,35 @@ Public Class frmReceive
         '　機能：チェック
 
         If txtMAddr.Text = "" Then
-            wkMsg = "メールアドレスが入力されていません。"
+            wkMsg = DataArea.Msg4
         End If
 
         If txtAcct.Text = "" Then
-            wkMsg = "アカウントが入力されていません。"
+            wkMsg = DataArea.Msg5
         End If
 
         If txtPWD.Text = "" Then
-            wkMsg = "パスワードが入力されていません。"
+            wkMsg = DataArea.Msg6
         End If
 
         If txtPOP.Text = "" Then
-            wkMsg = "POPサーバーが入力されていません。"
+            wkMsg = DataArea.Msg7
         End If
 
         If txtIntvl.Text = "" Or IsNumeric(txtIntvl.Text) = False Then
-            wkMsg = "監視間隔が正しく入力されていません。"
+            wkMsg = DataArea.Msg8
         End If
 
         If wkMsg = "" Then
             ' IsNumeric accepts text such as "1.5", so TryParse is still needed. "1.5" and "0" are
             ' both rejected here.
             If Integer.TryParse(txtIntvl.Text, wkIntvl) = False OrElse wkIntvl < 1 Then
-                wkMsg = "監視間隔が正しく入力されていません。"
+                wkMsg = DataArea.Msg8
             End If
         End If
 
         If wkMsg <> "" Then
-            MsgBox(wkMsg, MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox(wkMsg, MsgBoxStyle.OkOnly, DataArea.Title)
             Exit Sub
         End If
 
@@ -61,7 +61,7 @@ Public Class frmReceive
             ' The arrays are used from index 1 up to the count. Index 0 is never filled.
             For i = 1 To DataArea.ReceiveCnt
                 If DataArea.ReceiveAddr(i).MAddr = txtMAddr.Text Then
-                    MsgBox("メールアドレスが重複しています。", MsgBoxStyle.OkOnly, "メールが参る！")
+                    MsgBox(DataArea.Msg3, MsgBoxStyle.OkOnly, DataArea.Title)
                     Exit Sub
                 End If
             Next
@@ -73,7 +73,7 @@ Public Class frmReceive
                     ' A monitored address that is also a notice target would receive its own
                     ' notices and trigger them again.
                     If DataArea.SendAddr(i).MAddr = txtMAddr.Text Then
-                        MsgBox("監視元と通知先に同じアドレスがあり、無限ループします。", MsgBoxStyle.OkOnly, "メールが参る！")
+                        MsgBox(DataArea.Msg13, MsgBoxStyle.OkOnly, DataArea.Title)
                         Exit Sub
                     End If
                 End With
@@ -87,19 +87,19 @@ Public Class frmReceive
             If txtSMTP.Text = "" Then
                 ' wkMsg is empty here. When both fields are missing, the cipher text message
                 ' replaces the SMTP one.
-                wkMsg = "SMTPサーバーが入力されていません。"
+                wkMsg = DataArea.Msg9
             End If
 
             '******************************
             '　機能：暗号文送信の場合、暗号文が未入力ならば、プロシージャを抜ける
             If RBCrypt.Checked Then
                 If txtCrypt.Text = "" Then
-                    wkMsg = "暗号文が入力されていません。"
+                    wkMsg = DataArea.Msg10
                 End If
             End If
 
             If wkMsg <> "" Then
-                MsgBox(wkMsg, MsgBoxStyle.OkOnly, "メールが参る！")
+                MsgBox(wkMsg, MsgBoxStyle.OkOnly, DataArea.Title)
                 Exit Sub
             End If
 
@@ -110,7 +110,7 @@ Public Class frmReceive
                 For i = 1 To DataArea.ReceiveCnt
                     With DataArea.ReceiveAddr(i)
                         If .SenderAddr = True AndAlso chkSender.Checked = True Then
-                            If MsgBox("他に通知元アドレスとして指定されているものがあります。置き換えますか？", MsgBoxStyle.YesNo, "メールが参る！") = MsgBoxResult.Yes Then
+                            If MsgBox(DataArea.Msg11, MsgBoxStyle.YesNo, DataArea.Title) = MsgBoxResult.Yes Then
                                 .SenderAddr = False
                                 '******************************************************************************************
                                 '*　罫線　データ更新処理

@@ -95,39 +95,39 @@ Public Class frmReceiveEdit
         '--- エラーチェック ---
         'メールアドレス
         If txtMAddr.Text = "" Then
-            strErrMsg = "メールアドレスが入力されていません。"
+            strErrMsg = Msg4
         End If
 
         'アカウント
         If txtAcct.Text = "" Then
-            strErrMsg = "アカウントが入力されていません。"
+            strErrMsg = Msg5
         End If
 
         'パスワード
         If txtPWD.Text = "" Then
-            strErrMsg = "パスワードが入力されていません。"
+            strErrMsg = Msg6
         End If
 
         'POPサーバー
         If txtPOP.Text = "" Then
-            strErrMsg = "POPサーバーが入力されていません。"
+            strErrMsg = Msg7
         End If
 
         '監視間隔
         If (txtIntvl.Text = "") Or (Not Integer.TryParse(txtIntvl.Text, intIntvl)) Then
-            strErrMsg = "監視間隔が正しく入力されていません。"
+            strErrMsg = Msg8
         End If
 
         ' This runs only when all earlier checks passed, so TryParse has already accepted the text
         ' and Parse cannot throw. Values such as "0" or "-5" are rejected here.
         If strErrMsg = "" Then
             If Integer.Parse(txtIntvl.Text) < 1 Then
-                strErrMsg = "監視間隔が正しく入力されていません。"
+                strErrMsg = Msg8
             End If
         End If
 
         If strErrMsg <> "" Then
-            MsgBox(strErrMsg, MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox(strErrMsg, MsgBoxStyle.OkOnly, Title)
             Exit Sub
         End If
 
@@ -136,18 +136,18 @@ Public Class frmReceiveEdit
 
             'SMTPサーバー
             If txtSMTP.Text = "" Then
-                strErrMsg = "SMTPサーバーが入力されていません。"
+                strErrMsg = Msg9
             End If
 
             '本文送信暗号文
             If RBCrypt.Checked = True Then
                 If txtCrypt.Text = "" Then
-                    strErrMsg = "暗号文が入力されていません。"
+                    strErrMsg = Msg10
                 End If
             End If
 
             If strErrMsg <> "" Then
-                MsgBox(strErrMsg, MsgBoxStyle.OkOnly, "メールが参る！")
+                MsgBox(strErrMsg, MsgBoxStyle.OkOnly, Title)
                 Exit Sub
             End If
 
@@ -160,8 +160,8 @@ Public Class frmReceiveEdit
                     If ReceiveAddr(i).SenderAddr = True Then
                         If (chkSender.Checked = True) Then  '受信通知文の設定ボタンに対し、現在チェックがついていることを確認
                             If ReceiveAddr(i).MAddr <> txtMAddr.Text Then
-                                If MsgBox("他に通知元アドレスとして指定されているものがあります。置き換えますか？", _
-                                            MsgBoxStyle.YesNo, "メールが参る！") = MsgBoxResult.Yes Then
+                                If MsgBox(Msg11, _
+                                            MsgBoxStyle.YesNo, Title) = MsgBoxResult.Yes Then
                                     ReceiveAddr(i).SenderAddr = False
                                 Else
                                     Exit Sub

@@ -11,18 +11,18 @@ Public Class frmSend
         Dim i As Integer
 
         If txtMAddr.Text = "" Then
-            MsgBox("メールアドレスが入力されていません。", MsgBoxStyle.OkOnly, "メールが参る！")
+            MsgBox(Msg4, MsgBoxStyle.OkOnly, Title)
             Exit Sub
         End If
         For i = 1 To SendCnt
             If SendAddr(i).MAddr = txtMAddr.Text Then
-                MsgBox("メールアドレスが重複しています。", MsgBoxStyle.OkOnly, "メールが参る！")
+                MsgBox(Msg3, MsgBoxStyle.OkOnly, Title)
                 Exit Sub
             End If
         Next
         For i = 1 To ReceiveCnt
             If ReceiveAddr(i).MAddr = txtMAddr.Text Then
-                MsgBox("監視元と通知先に同じアドレスがあり、無限ループします。", MsgBoxStyle.OkOnly, "メールが参る！")
+                MsgBox(Msg13, MsgBoxStyle.OkOnly, Title)
                 Exit Sub
             End If
         Next

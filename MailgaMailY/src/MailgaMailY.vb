@@ -53,13 +53,13 @@ Module MailgaMailY
         Modekeep = False
         CFlg = 0
 
-        value = RegAccess.GetReg("Software\MailgaMail", "ModeStatus")
+        value = RegAccess.GetReg(RegKey, "ModeStatus")
         If value <> "" Then
             ModeStatus = Integer.Parse(value)
         Else
             'レジストリに書き込み
             ModeStatus = 0
-            RegAccess.SetReg("Software\MailgaMail", "ModeStatus", ModeStatus.ToString)
+            RegAccess.SetReg(RegKey, "ModeStatus", ModeStatus.ToString)
         End If
 
         'メール送受信コンポーネント
@@ -76,13 +76,13 @@ Main:
         End If
 
         If ModeStatus <> 3 Then
-            value = RegAccess.GetReg("Software\MailgaMail", "ModeStatus")
+            value = RegAccess.GetReg(RegKey, "ModeStatus")
             If value <> "" Then
                 ModeStatus = Integer.Parse(value)
             Else
                 'レジストリに書き込み
                 ModeStatus = 0
-                RegAccess.SetReg("Software\MailgaMail", "ModeStatus", ModeStatus.ToString)
+                RegAccess.SetReg(RegKey, "ModeStatus", ModeStatus.ToString)
 
             End If
         End If
@@ -163,7 +163,7 @@ Main:
                     Next addrIdx
                 End If
                 ModeStatus = 2
-                RegAccess.SetReg("Software\MailgaMail", "ModeStatus", "2")
+                RegAccess.SetReg(RegKey, "ModeStatus", "2")
 
                 Modekeep = True
 
@@ -207,7 +207,7 @@ Main:
                                                         If RMail(idx).ReceiveNo = RecvNoWk Then
                                                             sToAddress = TempRMail(dupMail).Sender
                                                             strFrom = strMailFrom
-                                                            strSubject = "MailgaMail本文" & Convert.ToString(RecvNoWk, 16)
+                                                            strSubject = RequestSendingTitle & Convert.ToString(RecvNoWk, 16)
                                                             strBody = RMail(idx).Contents
                                                             strAttach = ""
                                                             If ReceiveAddr(addrIdx).AttachSend AndAlso RMail(idx).AttachCount > 0 AndAlso AttachCnt > 0 Then
@@ -255,7 +255,7 @@ Main:
                                                             sToAddress = SendAddr(idx).MAddr
                                                             strFrom = strMailFrom
                                                             s3 = Convert.ToString(RMail(RMailCnt).ReceiveNo, 16)
-                                                            strSubject = "MailgaMail通知" & s3
+                                                            strSubject = NoticeTitle & s3
                                                             strBody = "送信者：" & RMail(RMailCnt).Sender & vbCrLf
                                                             strBody = strBody & "受信アドレス：" & RMail(RMailCnt).MAddr & vbCrLf
                                                             strBody = strBody & "受信日時：" & Format(RMail(RMailCnt).ReceiveDate) & vbCrLf
@@ -467,7 +467,7 @@ Main:
 
             Case 3
                 ModeStatus = 0
-                RegAccess.SetReg("Software\MailgaMail", "ModeStatus", "0")
+                RegAccess.SetReg(RegKey, "ModeStatus", "0")
 
         End Select
 
@@ -710,7 +710,7 @@ Main:
         Dim p As Integer
         Dim strNo As String
 
-        p = InStr(3, TempRMail(RecvIdx).Subject, "MailgaMail通知", CompareMethod.Text)
+        p = InStr(3, TempRMail(RecvIdx).Subject, NoticeTitle, CompareMethod.Text)
         If p <> 0 Then
             If Len(TempRMail(RecvIdx).Subject) >= p + 12 Then
 
