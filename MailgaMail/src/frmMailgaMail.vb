@@ -668,11 +668,8 @@ Public Class frmMailgaMail
     ''' </summary>
     Private Sub メールが参るのヘルプHToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles メールが参るのヘルプHToolStripMenuItem.Click
         Dim lngCnt As Integer
-        Dim wAPI As IntPtr
 
-        wAPI = Me.Handle
-
-        lngCnt = WinHelpByStr(wAPI.ToInt32, My.Application.Info.DirectoryPath & _
+        lngCnt = WinHelpByStr(Me.Handle.ToInt32, My.Application.Info.DirectoryPath & _
                                             "\Help\MailgaMail.HLP", HELP_FINDER, "")
 
     End Sub

@@ -120,9 +120,6 @@ Public Class frmReceive
                                     End
                                 End If
 
-                                Dim wkValues As String = ""
-                                Dim wkField As String = ""
-
                                 ' Single quotes are doubled so the address can sit inside the SQL
                                 ' string literal.
                                 If RecordUpdate(cn1, cmd1, dr1, DataArea.DBPath, "WatchTable", _
@@ -209,12 +206,12 @@ Public Class frmReceive
             End
         End If
 
-        Dim wk1Values As String = ""
-        Dim wk1Field As String = ""
+        Dim wkValues As String = ""
+        Dim wkField As String = ""
 
-        SetRFieldsValues(wk1Field, wk1Values, DataArea.ReceiveAddr(DataArea.ReceiveCnt))
+        SetRFieldsValues(wkField, wkValues, DataArea.ReceiveAddr(DataArea.ReceiveCnt))
 
-        If RecordInsert(cn1, cmd1, dr1, DataArea.DBPath, "WatchTable", wk1Field, wk1Values, "12") = False Then
+        If RecordInsert(cn1, cmd1, dr1, DataArea.DBPath, "WatchTable", wkField, wkValues, "12") = False Then
             End
         End If
 

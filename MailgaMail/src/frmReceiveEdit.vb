@@ -85,7 +85,6 @@ Public Class frmReceiveEdit
         Dim i As Integer
         Dim strErrMsg As String
         Dim strfld As String                    '代入フィールド名用
-        Dim strvlu As String                    '代入フィールド値用
         Dim intIntvl As Integer
 
         ' Each failing check overwrites strErrMsg, so only the last failing field's message is
@@ -173,7 +172,6 @@ Public Class frmReceiveEdit
                                 End If
 
                                 strfld = ""
-                                strvlu = ""
 
                                 If RecordUpdate(cn1, cmd1, dr1, DBPath, "WatchTable", _
                                             "MAddr = '" & Replace(ReceiveAddr(i).MAddr, "'", "''") & "'", _
@@ -246,7 +244,6 @@ Public Class frmReceiveEdit
         End If
 
         strfld = ""
-        strvlu = ""
         Dim strSet As String = ""               '代入フィールド句用
 
         'レコード更新値をセット

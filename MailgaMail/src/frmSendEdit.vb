@@ -4,8 +4,6 @@ Public Class frmSendEdit
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim SQLstr As String = ""
-
         SendAddrWk.MAddr = txtMAddr.Text
         ' Only SendStatus is carried over from the stored entry. The other fields are rebuilt
         ' here.
@@ -45,12 +43,12 @@ Public Class frmSendEdit
     End Sub
 
     Private Sub frmSendEdit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim LocalCounter As Integer
-        LocalCounter = CLBSSelect + 1
+        Dim lngI As Integer
+        lngI = CLBSSelect + 1
 
-        txtMAddr.Text = SendAddr(LocalCounter).MAddr
+        txtMAddr.Text = SendAddr(lngI).MAddr
         ' Any other Kind leaves the designer default, RBTitle, checked.
-        Select Case SendAddr(LocalCounter).Kind
+        Select Case SendAddr(lngI).Kind
             Case 1 : RBTitle.Checked = True
             Case 2 : RBContents.Checked = True
             Case 3 : RBAttach.Checked = True

@@ -43,7 +43,7 @@ Partial Module DataArea
     Public SMailWk As SMail_STR
     Public SMailCnt As Integer
     Public AttachFileTable() As AttachFile_STR   '選択された添付ファイルのテーブル
-    Public AttachCnt As String  '選択された添付ファイル数
+    Public AttachCnt As Integer  '選択された添付ファイル数
     Public AttachFolder As String    'フォルダーネーム
 
     Public Structure AttachFile_STR '添付ファイルテーブル

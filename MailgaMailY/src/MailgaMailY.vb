@@ -8,7 +8,7 @@ Module MailgaMailY
         Dim appSettings As AppSettingsReader = New AppSettingsReader  'reserveday
 
         Dim rAttach As Integer
-        Dim strBody, s1, strAttach As String
+        Dim strBody, strReserveDay, strAttach As String
         Dim addrIdx As Integer
         Dim Modekeep As Boolean
         Dim dupMail, idx, attachIdx As Integer
@@ -24,7 +24,7 @@ Module MailgaMailY
         Dim tmpMailReceive, dupFlg As Boolean
         Dim cntDB As Integer
         Dim strRtn As String
-        Dim s2, s3 As String
+        Dim strNo As String
         Dim DDate As DateTime
         Dim ErrMsg As String
         Dim delRecord, watchFlg As Boolean
@@ -254,8 +254,8 @@ Main:
                                                         If SendAddr(idx).SendStatus AndAlso SendAddr(idx).NoticeTime <= TempRMail(dupMail).ReceiveDate AndAlso SendAddr(idx).NoticeNo < RMail(RMailCnt).ReceiveNo Then
                                                             sToAddress = SendAddr(idx).MAddr
                                                             strFrom = strMailFrom
-                                                            s3 = Convert.ToString(RMail(RMailCnt).ReceiveNo, 16)
-                                                            strSubject = NoticeTitle & s3
+                                                            strNo = Convert.ToString(RMail(RMailCnt).ReceiveNo, 16)
+                                                            strSubject = NoticeTitle & strNo
                                                             strBody = "送信者：" & RMail(RMailCnt).Sender & vbCrLf
                                                             strBody = strBody & "受信アドレス：" & RMail(RMailCnt).MAddr & vbCrLf
                                                             strBody = strBody & "受信日時：" & Format(RMail(RMailCnt).ReceiveDate) & vbCrLf
@@ -288,7 +288,7 @@ Main:
                                                                 Next attachIdx
                                                             End If
                                                             Try
-                                                                s2 = bobj.SendMail(MailQueue, sToAddress, strFrom, strSubject, strBody, strAttach)
+                                                                strRtn = bobj.SendMail(MailQueue, sToAddress, strFrom, strSubject, strBody, strAttach)
                                                             Catch ex As Exception
                                                             End Try
                                                             SendChk = True
@@ -362,8 +362,8 @@ Main:
                     'メール保持期間パラメータ取得(config/AppSettings)
                     KeepLimit = 7 'Initセット
                     Try
-                        s1 = appSettings.GetValue("ReserveDay", Type.GetType("System.String")).ToString
-                        KeepLimit = Integer.Parse(s1)
+                        strReserveDay = appSettings.GetValue("ReserveDay", GetType(String)).ToString
+                        KeepLimit = Integer.Parse(strReserveDay)
                     Catch
                         '取得できなかった場合はデフォルト
                     End Try
@@ -546,11 +546,11 @@ Main:
             NewAttachDir = AttachFolder & "\" & RMail(RMailCnt).AttachFolderName
 
             'フォルダ内のファイルを追加
-            Dim strFolder As String
-            For Each strFolder In Directory.GetFiles(NewAttachDir)
+            Dim strFile As String
+            For Each strFile In Directory.GetFiles(NewAttachDir)
                 AttachCnt = AttachCnt + 1
                 AttachFileTable(AttachCnt).ReceiveNo = RMail(RMailCnt).ReceiveNo
-                AttachFileTable(AttachCnt).FileName = Mid(strFolder, Len(NewAttachDir) + 2)
+                AttachFileTable(AttachCnt).FileName = Mid(strFile, Len(NewAttachDir) + 2)
                 If RecordInsert(cn1, cmd1, dr1, DBPath, "AttachFile", "ReceiveNo, AttachFileName", AttachFileTable(AttachCnt).ReceiveNo.ToString & ", '" & Replace(AttachFileTable(AttachCnt).FileName, "'", "''") & "'", "374") = False Then
                     End
                 End If
@@ -613,10 +613,8 @@ Main:
         Dim Counter As Integer
         Dim msgfile As String
 
-        Dim args(5) As String
-
         Dim receiveFolder As String
-        Dim s1 As DateTime
+        Dim receiveDate As DateTime
 
         'テンポラリディレクトリを空にする
         If Directory.Exists(System.Windows.Forms.Application.StartupPath & "\MailgaMailWk") = True Then
@@ -648,8 +646,8 @@ Main:
                             ReDim Preserve TempRMail(Mcnt)
                         End If
 
-                        s1 = Now()
-                        WkAttachDir = s1.Year.ToString & Format(s1.Month, "00") & Format(s1.Day, "00") & Format(s1.Hour, "00") & Format(s1.Minute, "00") & Format(s1.Second, "00") & Format(s1.Millisecond, "000") & Counter.ToString & "_" & ReceiveAddr(ReceiveAddrIndex).MAddr
+                        receiveDate = Now()
+                        WkAttachDir = receiveDate.Year.ToString & Format(receiveDate.Month, "00") & Format(receiveDate.Day, "00") & Format(receiveDate.Hour, "00") & Format(receiveDate.Minute, "00") & Format(receiveDate.Second, "00") & Format(receiveDate.Millisecond, "000") & Counter.ToString & "_" & ReceiveAddr(ReceiveAddrIndex).MAddr
                         NewAttachDir = AttachFolder & "\" & WkAttachDir
 
                         Directory.CreateDirectory(NewAttachDir)
@@ -660,7 +658,7 @@ Main:
 
                         TempRMail(Mcnt).Sender = Mid(cbrtn(1), 7)
                         TempRMail(Mcnt).SendDate = DateTime.Parse(Mid(cbrtn(2), 7))
-                        TempRMail(Mcnt).ReceiveDate = s1
+                        TempRMail(Mcnt).ReceiveDate = receiveDate
                         TempRMail(Mcnt).Subject = Mid(cbrtn(0), 10)
                         TempRMail(Mcnt).Contents = Mid(cbrtn(3), 7)
                         TempRMail(Mcnt).AttachFolderName = WkAttachDir
@@ -813,7 +811,7 @@ Main:
         End If
     End Sub
     Private Sub WatchTableRead()
-        Dim s1 As Integer
+        Dim RecNo As Integer
 
         If RecordCountGet(cn1, cmd1, dr1, DBPath, "WatchTable", "", ReceiveCnt, "3") = False Then
             End
@@ -822,9 +820,9 @@ Main:
         If ReceiveCnt > 0 Then
             ReDim ReceiveAddr(ReceiveCnt)
             Dim intWkReceiveAddr As Integer
-            s1 = 0
+            RecNo = 0
             For intWkReceiveAddr = 1 To ReceiveCnt
-                If RecordGet(cn1, cmd1, dr1, DBPath, "WatchTable", "", s1, "4") = False Then
+                If RecordGet(cn1, cmd1, dr1, DBPath, "WatchTable", "", RecNo, "4") = False Then
                     End
                 End If
                 With ReceiveAddr(intWkReceiveAddr)
@@ -887,7 +885,7 @@ Main:
 
     End Sub
     Private Sub NoticeTableRead()
-        Dim s1 As Integer
+        Dim RecNo As Integer
 
         If RecordCountGet(cn1, cmd1, dr1, DBPath, "NoticeTable", "", SendCnt, "5") = False Then
             End
@@ -896,9 +894,9 @@ Main:
         If SendCnt > 0 Then
             ReDim SendAddr(SendCnt)
             Dim intWkSendAddr As Integer
-            s1 = 0
+            RecNo = 0
             For intWkSendAddr = 1 To SendCnt
-                If RecordGet(cn1, cmd1, dr1, DBPath, "NoticeTable", "", s1, "6") = False Then
+                If RecordGet(cn1, cmd1, dr1, DBPath, "NoticeTable", "", RecNo, "6") = False Then
                     End
                 End If
                 With SendAddr(intWkSendAddr)
@@ -927,7 +925,7 @@ Main:
 
     End Sub
     Private Sub ReceiveTableRead()
-        Dim s1 As Integer
+        Dim RecNo As Integer
 
         If RecordCountGet(cn1, cmd1, dr1, DBPath, "ReceiveTable", "", RMailCnt, "311") = False Then
             End
@@ -936,9 +934,9 @@ Main:
         If RMailCnt > 0 Then
             ReDim RMail(RMailCnt)
             Dim intWkMail As Integer
-            s1 = 0
+            RecNo = 0
             For intWkMail = 1 To RMailCnt
-                If RecordGet(cn1, cmd1, dr1, DBPath, "ReceiveTable", "", s1, "312") = False Then
+                If RecordGet(cn1, cmd1, dr1, DBPath, "ReceiveTable", "", RecNo, "312") = False Then
                     End
                 End If
                 Call ReceiveDataGet()
@@ -950,7 +948,7 @@ Main:
 
     End Sub
     Private Sub AttachFileTableRead()
-        Dim s1 As Integer
+        Dim RecNo As Integer
 
 
         If RecordCountGet(cn1, cmd1, dr1, DBPath, "AttachFile", "", AttachCnt, "361") = False Then
@@ -960,9 +958,9 @@ Main:
         If AttachCnt > 0 Then
             ReDim AttachFileTable(AttachCnt)
             Dim intWkAttachFileTable As Integer
-            s1 = 0
+            RecNo = 0
             For intWkAttachFileTable = 1 To AttachCnt
-                If RecordGet(cn1, cmd1, dr1, DBPath, "AttachFile", "", s1, "362") = False Then
+                If RecordGet(cn1, cmd1, dr1, DBPath, "AttachFile", "", RecNo, "362") = False Then
                     End
                 End If
                 With AttachFileTable(intWkAttachFileTable)
@@ -980,7 +978,7 @@ Main:
 
     End Sub
     Private Sub SendTableRead()
-        Dim s1 As Integer
+        Dim RecNo As Integer
 
         If RecordCountGet(cn1, cmd1, dr1, DBPath, "SendTable", "", SMailCnt, "321") = False Then
             End
@@ -989,9 +987,9 @@ Main:
         If SMailCnt > 0 Then
             ReDim SMail(SMailCnt)
             Dim intWkMail As Integer
-            s1 = 0
+            RecNo = 0
             For intWkMail = 1 To SMailCnt
-                If RecordGet(cn1, cmd1, dr1, DBPath, "SendTable", "", s1, "322") = False Then
+                If RecordGet(cn1, cmd1, dr1, DBPath, "SendTable", "", RecNo, "322") = False Then
                     End
                 End If
                 Call SendDataGet()
